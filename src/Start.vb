@@ -26,7 +26,9 @@ Public Class Start
     ''' <summary>
     ''' Sleep blocks the UI thread, so the form does not repaint during each 500 ms reply wait.
     ''' </summary>
-    Private Declare Sub Sleep Lib "kernel32" (ByVal dwMilliseconds As Int32)
+    Private Sub Sleep(ByVal dwMilliseconds As Int32)
+        Thread.Sleep(dwMilliseconds)
+    End Sub
 
     Private Sub Start_Load(eventSender As Object, eventArgs As EventArgs) Handles Me.Load
         On Error Resume Next
@@ -46,9 +48,9 @@ Public Class Start
         ' Receivedata swallows that. The port can then be bound again on the next line.
         Client.Close()
         Client = New UdpClient(1007)
-        ' Commands always go to this fixed address, whatever is typed into the IP fields. Label2
-        ' warns against giving this PC the same address.
-        AdresBR = "192.168.0.100"
+        ' Commands go to the address in the environment variable AdresBR, else to this fixed one,
+        ' whatever is typed into the IP fields. Label2 warns against giving this PC that address.
+        AdresBR = If(Environment.GetEnvironmentVariable("AdresBR"), "192.168.0.100")
         Od1 = 0
         Od2 = 0
         Od3 = 0
@@ -176,8 +178,8 @@ Public Class Start
         Port1HiA = Dec_Hex(CRC_H)
         Port1LoA = Dec_Hex(CRC_L)
 
-        ' Each hex pair becomes one character. Chr here and Encoding.Default below must use the
-        ' same code page, or bytes above 127 will not reach the wire unchanged.
+        ' Each hex pair becomes one character. Chr here and the encoding below must use the same
+        ' ANSI code page, or bytes above 127 will not reach the wire unchanged.
         Polecenie = Chr(Hex_Dec(Deviceaddress)) & Chr(Hex_Dec(Deviceport)) & Chr(Hex_Dec(DeviceServiceR1)) & Chr(Hex_Dec(DeviceServiceR2)) & Chr(Hex_Dec(DeviceServiceR3)) & Chr(Hex_Dec(DeviceServiceR4)) & Chr(Hex_Dec(DeviceServiceR5)) & Chr(Hex_Dec(DeviceServiceR6)) & _
             Chr(Hex_Dec(DeviceServiceR7)) & Chr(Hex_Dec(IP1)) & Chr(Hex_Dec(IP2)) & Chr(Hex_Dec(IP3)) & Chr(Hex_Dec(IP4)) & Chr(Hex_Dec(IP5)) & Chr(Hex_Dec(IP6)) & Chr(Hex_Dec(IP7)) & Chr(Hex_Dec(Port1A5)) & Chr(Hex_Dec(Port1A6)) & Chr(Hex_Dec(Port1A1)) & Chr(Hex_Dec(Port1A2)) & Chr(Hex_Dec(Port1A3)) & _
             Chr(Hex_Dec(Port1A4)) & Chr(Hex_Dec(Port1A7)) & Chr(Hex_Dec(Port1HiA)) & Chr(Hex_Dec(Port1LoA))
@@ -190,7 +192,7 @@ Public Class Start
         thread = New Thread(AddressOf Receivedata)
         thread.IsBackground = True
         thread.Start()
-        bytes = Encoding.Default.GetBytes(Polecenie)
+        bytes = Encoding.GetEncoding(CultureInfo.CurrentCulture.TextInfo.ANSICodePage).GetBytes(Polecenie)
         Client.Send(bytes, bytes.Length, anyAdress)
         ' This is the only wait. A reply arriving after 500 ms is not seen by this click, and
         ' Przyszlo_LAN stays "".
@@ -358,7 +360,7 @@ Public Class Start
             Dim data As Byte()
             Dim anyAdress1 As IPEndPoint = Nothing
             data = Client.Receive(anyAdress1)
-            Przyszlo_LAN = Encoding.Default.GetString(data, 0, data.Length)
+            Przyszlo_LAN = Encoding.GetEncoding(CultureInfo.CurrentCulture.TextInfo.ANSICodePage).GetString(data, 0, data.Length)
         Catch ex As Exception
         End Try
     End Sub
@@ -443,7 +445,7 @@ Public Class Start
         On Error Resume Next
         Client.Close()
         Client = New UdpClient(1007)
-        AdresBR = "192.168.0.100"
+        AdresBR = If(Environment.GetEnvironmentVariable("AdresBR"), "192.168.0.100")
         Od1 = 0
         Od2 = 0
         Od3 = 0
@@ -557,7 +559,7 @@ Public Class Start
         thread = New Thread(AddressOf Receivedata)
         thread.IsBackground = True
         thread.Start()
-        bytes = Encoding.Default.GetBytes(Polecenie)
+        bytes = Encoding.GetEncoding(CultureInfo.CurrentCulture.TextInfo.ANSICodePage).GetBytes(Polecenie)
         Client.Send(bytes, bytes.Length, anyAdress)
         Call Sleep(500)
 
