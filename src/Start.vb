@@ -627,7 +627,12 @@ Public Class Start
         Client.Close()
         Client = New UdpClient(1007)
 
-        MsgBox("adres IP: " & Od2 & "." & Od3 & "." & Od4 & "." & Od5 & "  Port: " & Od6 * 256 + Od7)
+        ' With no reply, or one not starting with EB, Od1A is still "" and the error is shown.
+        If Od1A = "EB" Then
+            MsgBox("adres IP: " & Od2 & "." & Od3 & "." & Od4 & "." & Od5 & "  Port: " & Od6 * 256 + Od7)
+        Else
+            MsgBox("Adres IP nie został odczytany ze sterownika", MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, "Zalvanix")
+        End If
 
     End Sub
 End Class

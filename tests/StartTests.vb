@@ -94,6 +94,13 @@ Public Class StartTests
     <Test> Public Sub SprawdzIP_na_nowym_sterowniku()
         Otworz()
         Assert.AreEqual("adres IP: 127.0.0.2  Port: 1007", Kliknij("Klawisz_sprawdz_IP"))
+        ' A controller at 127.0.0.3 that does not answer.
+        Using Milczy As New UdpClient()
+            Milczy.Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True)
+            Milczy.Client.Bind(New IPEndPoint(IPAddress.Parse("127.0.0.3"), 1007))
+            Environment.SetEnvironmentVariable("AdresBR", "127.0.0.3")
+            Assert.AreEqual("Adres IP nie został odczytany ze sterownika", Kliknij("Klawisz_sprawdz_IP"))
+        End Using
     End Sub
 
     <Test> Public Sub ZmienIP_z_pustym_polem_nie_zapisuje()
