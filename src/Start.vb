@@ -385,8 +385,8 @@ Public Class Start
         ILE_POL = Len(LiczbaCCITTdoPoliczenia)
         I = 1
         Do
-            Dim WyliczaneMD5Klucze As String = Mid(LiczbaCCITTdoPoliczenia, I, 2)
-            WyliczaneMD5Klucze = Hex_Dec(WyliczaneMD5Klucze)
+            Dim BajtDanych As String = Mid(LiczbaCCITTdoPoliczenia, I, 2)
+            BajtDanych = Hex_Dec(BajtDanych)
             KolejneBity = 8
             Do While KolejneBity > 0
                 If (CRC_H > 127) Then
@@ -407,7 +407,7 @@ Public Class Start
 
                     ' Here the data bit goes in inverted because the top bit was 1. In the Else
                     ' branch it goes in as is.
-                    If (WyliczaneMD5Klucze > 127) Then
+                    If (BajtDanych > 127) Then
                         CRC_L = CRC_L * 2 Mod 256
                     Else
                         CRC_L = CRC_L * 2 Mod 256
@@ -424,7 +424,7 @@ Public Class Start
                     Else
                         CRC_H = CRC_H * 2 Mod 256
                     End If
-                    If (WyliczaneMD5Klucze > 127) Then
+                    If (BajtDanych > 127) Then
                         CRC_L = CRC_L * 2 Mod 256
                         CRC_L = CRC_L + 1
                     Else
@@ -432,7 +432,7 @@ Public Class Start
                     End If
                 End If
                 ' Shifts the data byte so its next bit sits at bit 7.
-                WyliczaneMD5Klucze = (CDbl(WyliczaneMD5Klucze) * 2 Mod 256)
+                BajtDanych = (CDbl(BajtDanych) * 2 Mod 256)
                 KolejneBity = KolejneBity - 1
             Loop
             I = I + 2
