@@ -106,7 +106,7 @@ Public Class Start
         Dim IP1, IP2, IP3, IP4, IP5, IP6 As String
 
         Dim bytes As Byte()
-        Dim Port1HiA, Port1LoA, Port1A1, Port1A2, Port1A3, Port1A4, Port1A5, Port1A6, Port1A7 As String
+        Dim CRC_HA, CRC_LA, Port1A1, Port1A2, Port1A3, Port1A4, Port1A5, Port1A6, Port1A7 As String
 
         Dim thread As Thread
         Dim anyAdress As IPEndPoint
@@ -163,26 +163,26 @@ Public Class Start
         Port1A3 = "00"
         Port1A4 = "00"
         Port1A7 = "00"
-        Port1HiA = "00"
-        Port1LoA = "00"
+        CRC_HA = "00"
+        CRC_LA = "00"
 
         ' This is the 25-byte frame as hex pairs: EB, BB, service 03, six zero bytes, four IP
         ' octets, three zero bytes, port high and low, five zero bytes, and two "00" checksum
         ' placeholders.
-        LiczbaCCITTdoPoliczenia = Deviceaddress & Deviceport & DeviceServiceR1 & DeviceServiceR2 & DeviceServiceR3 & DeviceServiceR4 & DeviceServiceR5 & DeviceServiceR6 & DeviceServiceR7 & IP1 & IP2 & IP3 & IP4 & IP5 & IP6 & IP7 & Port1A5 & Port1A6 & Port1A1 & Port1A2 & Port1A3 & Port1A4 & Port1A7 & Port1HiA & Port1LoA
+        LiczbaCCITTdoPoliczenia = Deviceaddress & Deviceport & DeviceServiceR1 & DeviceServiceR2 & DeviceServiceR3 & DeviceServiceR4 & DeviceServiceR5 & DeviceServiceR6 & DeviceServiceR7 & IP1 & IP2 & IP3 & IP4 & IP5 & IP6 & IP7 & Port1A5 & Port1A6 & Port1A1 & Port1A2 & Port1A3 & Port1A4 & Port1A7 & CRC_HA & CRC_LA
 
-        ' The checksum is taken while the last two bytes are still "00". Filling Port1HiA/Port1LoA
+        ' The checksum is taken while the last two bytes are still "00". Filling CRC_HA/CRC_LA
         ' first would change the result.
         Call LICZENIE_CCITT_ZALVANIX()
 
-        Port1HiA = Dec_Hex(CRC_H)
-        Port1LoA = Dec_Hex(CRC_L)
+        CRC_HA = Dec_Hex(CRC_H)
+        CRC_LA = Dec_Hex(CRC_L)
 
         ' Each hex pair becomes one character. Chr here and the encoding below must use the same
         ' ANSI code page, or bytes above 127 will not reach the wire unchanged.
         Polecenie = Chr(Hex_Dec(Deviceaddress)) & Chr(Hex_Dec(Deviceport)) & Chr(Hex_Dec(DeviceServiceR1)) & Chr(Hex_Dec(DeviceServiceR2)) & Chr(Hex_Dec(DeviceServiceR3)) & Chr(Hex_Dec(DeviceServiceR4)) & Chr(Hex_Dec(DeviceServiceR5)) & Chr(Hex_Dec(DeviceServiceR6)) & _
             Chr(Hex_Dec(DeviceServiceR7)) & Chr(Hex_Dec(IP1)) & Chr(Hex_Dec(IP2)) & Chr(Hex_Dec(IP3)) & Chr(Hex_Dec(IP4)) & Chr(Hex_Dec(IP5)) & Chr(Hex_Dec(IP6)) & Chr(Hex_Dec(IP7)) & Chr(Hex_Dec(Port1A5)) & Chr(Hex_Dec(Port1A6)) & Chr(Hex_Dec(Port1A1)) & Chr(Hex_Dec(Port1A2)) & Chr(Hex_Dec(Port1A3)) & _
-            Chr(Hex_Dec(Port1A4)) & Chr(Hex_Dec(Port1A7)) & Chr(Hex_Dec(Port1HiA)) & Chr(Hex_Dec(Port1LoA))
+            Chr(Hex_Dec(Port1A4)) & Chr(Hex_Dec(Port1A7)) & Chr(Hex_Dec(CRC_HA)) & Chr(Hex_Dec(CRC_LA))
 
         Przyszlo_LAN = ""
 
@@ -530,7 +530,7 @@ Public Class Start
         IP5 = "00"
         IP6 = "00"
 
-        Dim IP7, Port1HiA, Port1LoA, Port1A1, Port1A2, Port1A3, Port1A4, Port1A5, Port1A6, Port1A7 As String
+        Dim IP7, CRC_HA, CRC_LA, Port1A1, Port1A2, Port1A3, Port1A4, Port1A5, Port1A6, Port1A7 As String
         IP7 = "00"
         Port1A5 = "00"
         Port1A6 = "00"
@@ -539,19 +539,19 @@ Public Class Start
         Port1A3 = "00"
         Port1A4 = "00"
         Port1A7 = "00"
-        Port1HiA = "00"
-        Port1LoA = "00"
+        CRC_HA = "00"
+        CRC_LA = "00"
 
-        LiczbaCCITTdoPoliczenia = Deviceaddress & Deviceport & DeviceServiceR1 & DeviceServiceR2 & DeviceServiceR3 & DeviceServiceR4 & DeviceServiceR5 & DeviceServiceR6 & DeviceServiceR7 & IP1 & IP2 & IP3 & IP4 & IP5 & IP6 & IP7 & Port1A5 & Port1A6 & Port1A1 & Port1A2 & Port1A3 & Port1A4 & Port1A7 & Port1HiA & Port1LoA
+        LiczbaCCITTdoPoliczenia = Deviceaddress & Deviceport & DeviceServiceR1 & DeviceServiceR2 & DeviceServiceR3 & DeviceServiceR4 & DeviceServiceR5 & DeviceServiceR6 & DeviceServiceR7 & IP1 & IP2 & IP3 & IP4 & IP5 & IP6 & IP7 & Port1A5 & Port1A6 & Port1A1 & Port1A2 & Port1A3 & Port1A4 & Port1A7 & CRC_HA & CRC_LA
 
         Call LICZENIE_CCITT_ZALVANIX()
 
-        Port1HiA = Dec_Hex(CRC_H)
-        Port1LoA = Dec_Hex(CRC_L)
+        CRC_HA = Dec_Hex(CRC_H)
+        CRC_LA = Dec_Hex(CRC_L)
 
         Polecenie = Chr(Hex_Dec(Deviceaddress)) & Chr(Hex_Dec(Deviceport)) & Chr(Hex_Dec(DeviceServiceR1)) & Chr(Hex_Dec(DeviceServiceR2)) & Chr(Hex_Dec(DeviceServiceR3)) & Chr(Hex_Dec(DeviceServiceR4)) & Chr(Hex_Dec(DeviceServiceR5)) & Chr(Hex_Dec(DeviceServiceR6)) & _
             Chr(Hex_Dec(DeviceServiceR7)) & Chr(Hex_Dec(IP1)) & Chr(Hex_Dec(IP2)) & Chr(Hex_Dec(IP3)) & Chr(Hex_Dec(IP4)) & Chr(Hex_Dec(IP5)) & Chr(Hex_Dec(IP6)) & Chr(Hex_Dec(IP7)) & Chr(Hex_Dec(Port1A5)) & Chr(Hex_Dec(Port1A6)) & Chr(Hex_Dec(Port1A1)) & Chr(Hex_Dec(Port1A2)) & Chr(Hex_Dec(Port1A3)) & _
-            Chr(Hex_Dec(Port1A4)) & Chr(Hex_Dec(Port1A7)) & Chr(Hex_Dec(Port1HiA)) & Chr(Hex_Dec(Port1LoA))
+            Chr(Hex_Dec(Port1A4)) & Chr(Hex_Dec(Port1A7)) & Chr(Hex_Dec(CRC_HA)) & Chr(Hex_Dec(CRC_LA))
 
         Przyszlo_LAN = ""
 
