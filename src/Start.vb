@@ -109,7 +109,7 @@ Public Class Start
         Dim CRC_HA, CRC_LA, Port1A1, Port1A2, Port1A3, Port1A4, Port1A5, Port1A6, Port1A7 As String
 
         Dim thread As Thread
-        Dim anyAdress As IPEndPoint
+        Dim AdresSterownika As IPEndPoint
         Dim Polecenie As String
 
 
@@ -186,14 +186,14 @@ Public Class Start
 
         Przyszlo_LAN = ""
 
-        anyAdress = New IPEndPoint(IPAddress.Parse(AdresBR), 1007)
+        AdresSterownika = New IPEndPoint(IPAddress.Parse(AdresBR), 1007)
         ' The listener starts before the send so a fast reply is not missed. It runs as a
         ' background thread so it cannot keep the process alive.
         thread = New Thread(AddressOf Receivedata)
         thread.IsBackground = True
         thread.Start()
         bytes = Encoding.GetEncoding(CultureInfo.CurrentCulture.TextInfo.ANSICodePage).GetBytes(Polecenie)
-        Client.Send(bytes, bytes.Length, anyAdress)
+        Client.Send(bytes, bytes.Length, AdresSterownika)
         ' This is the only wait. A reply arriving after 500 ms is not seen by this click, and
         ' Przyszlo_LAN stays "".
         Call Sleep(500)
@@ -358,8 +358,8 @@ Public Class Start
     Private Sub Receivedata()
         Try
             Dim data As Byte()
-            Dim anyAdress1 As IPEndPoint = Nothing
-            data = Client.Receive(anyAdress1)
+            Dim AdresNadawcy As IPEndPoint = Nothing
+            data = Client.Receive(AdresNadawcy)
             Przyszlo_LAN = Encoding.GetEncoding(CultureInfo.CurrentCulture.TextInfo.ANSICodePage).GetString(data, 0, data.Length)
         Catch ex As Exception
         End Try
@@ -503,7 +503,7 @@ Public Class Start
         Dim bytes As Byte()
 
         Dim thread As Thread
-        Dim anyAdress As IPEndPoint
+        Dim AdresSterownika As IPEndPoint
         Dim Polecenie As String
 
         Dim Deviceaddress As String
@@ -555,12 +555,12 @@ Public Class Start
 
         Przyszlo_LAN = ""
 
-        anyAdress = New IPEndPoint(IPAddress.Parse(AdresBR), 1007)
+        AdresSterownika = New IPEndPoint(IPAddress.Parse(AdresBR), 1007)
         thread = New Thread(AddressOf Receivedata)
         thread.IsBackground = True
         thread.Start()
         bytes = Encoding.GetEncoding(CultureInfo.CurrentCulture.TextInfo.ANSICodePage).GetBytes(Polecenie)
-        Client.Send(bytes, bytes.Length, anyAdress)
+        Client.Send(bytes, bytes.Length, AdresSterownika)
         Call Sleep(500)
 
         If Len(Przyszlo_LAN) > 24 Then
