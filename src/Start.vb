@@ -186,7 +186,7 @@ Public Class Start
 
         Przyszlo_LAN = ""
 
-        AdresSterownika = New IPEndPoint(IPAddress.Parse(AdresBR), 1007)
+        AdresSterownika = New IPEndPoint(IPAddress.Parse(AdresBR), PortBR)
         ' The listener starts before the send so a fast reply is not missed. It runs as a
         ' background thread so it cannot keep the process alive.
         thread = New Thread(AddressOf Receivedata)
@@ -555,7 +555,7 @@ Public Class Start
 
         Przyszlo_LAN = ""
 
-        AdresSterownika = New IPEndPoint(IPAddress.Parse(AdresBR), 1007)
+        AdresSterownika = New IPEndPoint(IPAddress.Parse(AdresBR), PortBR)
         thread = New Thread(AddressOf Receivedata)
         thread.IsBackground = True
         thread.Start()
