@@ -200,8 +200,7 @@ Public Class Start
 
         ' At least 25 characters must have arrived before bytes 1–25 are read.
         If Len(Przyszlo_LAN) > 24 Then
-            ' Asc reads only the first character, so this tests byte 1 alone.
-            If Hex(Asc(Mid(Przyszlo_LAN, 1, 2))) = "EB" Then
+            If Hex(Asc(Mid(Przyszlo_LAN, 1, 1))) = "EB" Then
                 Od1A = Dec_Hex(Asc(Mid(Przyszlo_LAN, 1, 1)))
                 Od2A = Dec_Hex(Asc(Mid(Przyszlo_LAN, 2, 1)))
                 Od3A = Dec_Hex(Asc(Mid(Przyszlo_LAN, 3, 1)))
